@@ -2,7 +2,7 @@
 ' - the pharmacy program: its last login in the registry, and its SQL Server, which speaks
 '   the TDS that SqlClient uses on 127.0.0.1:14330 and runs each batch in SQLite, on an
 '   in-memory database per name given at login ("farmacia" holds datos.sql);
-' - the vendor's web server on 127.0.0.1:8089 (reached through http_proxy): it serves the
+' - the vendor's web server on port 8089 (reached through http_proxy): it serves the
 '   serial list, which as a licence server's list never holds a serial, and versiones.ver,
 '   and prints the reports of refused pharmacies.
 Module Servidores
