@@ -112,6 +112,8 @@ Public Class Form1
 
         Catch ex As Exception
             MessageBox.Show("error 108")
+        Finally
+            conex.Close()
         End Try
 
         consulta = "SELECT   valor   FROM         parametro WHERE     (idparametro = 'farmaciapoblacion')"
@@ -125,6 +127,8 @@ Public Class Form1
 
         Catch ex As Exception
             MessageBox.Show("error 109")
+        Finally
+            conex.Close()
         End Try
 
         cadena = "http://www.innova.example/index.php?name=chivato&apl=" & aplicacion & "&far=" & farmacia & "&loc=" & poblacion
@@ -153,6 +157,8 @@ Public Class Form1
 
         Catch ex As Exception
             MessageBox.Show("error 108")
+        Finally
+            conex.Close()
         End Try
         If Trim(fecha) = "" Then
             fecha = "Dato no encontrado"
