@@ -36,8 +36,7 @@ Public Class Form1
     End Sub
 
     Function leerClave(ByVal almacenado As String) As String
-        Dim servidor As String = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Consoft\Farmatic\Settings\LastLogin\", almacenado, Nothing)
-        Return servidor
+        Return My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Consoft\Farmatic\Settings\LastLogin\", almacenado, Nothing)
     End Function
 
     Private Sub comprobarCliente()
